@@ -30,7 +30,7 @@ Public Class VisualEnumerator
     ''' <summary>
     ''' The first item whose Text matches wins; with no match the getter returns 0.
     ''' </summary>
-    Public ReadOnly Property Value() As Integer
+    Public Property Value() As Integer
         Get
             Dim x As Integer
             For x = 0 To Items.Length - 1
@@ -39,6 +39,16 @@ Public Class VisualEnumerator
                 End If
             Next
         End Get
+        Set(ByVal Value As Integer)
+            Dim x As Integer
+            ' The first item with that value is chosen; with no match the choice stays.
+            For x = 0 To Items.Length - 1
+                If Items(x).Value = Value Then
+                    cmbEnum.SelectedItem = Items(x).Text
+                    Exit For
+                End If
+            Next
+        End Set
     End Property
 
     Public Sub InitialCall(ByRef iItems() As ItemStruct, ByVal Name As String, Optional ByVal Description As String = "No Description Avaliable.")
