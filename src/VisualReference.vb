@@ -32,7 +32,7 @@ Public Class VisualReference
                 Case Format.TagReference
                     ' Returns -1 when no tag matches the class in cmbAux and the filename in
                     ' cmbReference; otherwise returns the tag's Identifier.
-                    Return CInt(IIf(Map.LocateByTagClassAndFilename(cmbAux.Text, _
+                    Return CInt(If(Map.LocateByTagClassAndFilename(cmbAux.Text, _
                      cmbReference.Text) = -1, -1, _
                      Map.Tags(Map.LocateByTagClassAndFilename(cmbAux.Text, _
                      cmbReference.Text)).Identifier))

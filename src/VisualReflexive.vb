@@ -161,7 +161,9 @@ Public Class VisualReflexive
                             BR = Nothing
 
                             ' Entries are block numbers as strings, "0" to Count - 1. The handlers
-                            ' turn cmbBlock.Text back into an index with CInt.
+                            ' turn cmbBlock.Text back into an index with CInt. A reload replaces
+                            ' the entries of the block shown before.
+                            Me.cmbBlock.Items.Clear()
                             For I As Integer = 0 To Reflexive.Count - 1
                                 Me.cmbBlock.Items.Add(CStr(I))
                             Next
@@ -200,9 +202,10 @@ Public Class VisualReflexive
 
                 ' A struct child gets its own VisualReflexive. When this control is not root, the
                 ' child's parent offset is this reflexive's Offset, minus MetaOffset for
-                ' non-"sbsp" tags, plus ParentOffset, plus block index times Length. For example,
-                ' Offset 0x1000, MetaOffset 0x800, ParentOffset 0, block 2 and Length 0x40 give
-                ' 0x880. cmbBlock.Text is still empty at this point, so block 0 is used.
+                ' non-"sbsp" tags, plus block index times Length. For example, Offset 0x1000,
+                ' MetaOffset 0x800, block 2 and Length 0x40 give 0x880. ParentOffset is not added:
+                ' Offset already is the file offset of this reflexive's blocks. cmbBlock.Text is
+                ' still empty at this point, so block 0 is used.
                 Case "struct"
 
                     'Add a structure definition item to our collection and set the type....
@@ -222,7 +225,7 @@ Public Class VisualReflexive
 
                         'Because this isn't a root, we must add the parent's offset
                         StructInstance.InitialCall(Me.Map, Me.Tag, List(Start), Me.Length, Me.Magic,
-                        CInt(Me.Reflexive.Offset - CInt(IIf(Me.Map.Tags(Tag).TagType <> "sbsp", Me.Map.Tags(Tag).MetaOffset, 0))) + Me.ParentOffset +
+                        CInt(Me.Reflexive.Offset - CInt(IIf(Me.Map.Tags(Tag).TagType <> "sbsp", Me.Map.Tags(Tag).MetaOffset, 0))) +
                         CInt(IIf(Me.cmbBlock.Text = "", 0, Me.cmbBlock.Text)) * CInt(Me.Length))
                     End If
 
@@ -499,7 +502,7 @@ Public Class VisualReflexive
                 Blocks(0).Items(I3).Description = Items(I3).Description
                 Select Case Items(I3).Type
 
-                    Case "float"
+                    Case "float", "real"
 
                         Blocks(0).Items(I3).Value = BR.ReadSingle
                         ' Setting Text raises TextBox_Changed, which stores the text back into
@@ -730,7 +733,7 @@ Public Class VisualReflexive
             'we set the text to "count based offsets"...
             Select Case Items(Start).Type
 
-                Case "integer", "float", "short", "string32"
+                Case "integer", "float", "real", "short", "string32"
 
                     Items(Start).Container.Text = CStr(Blocks(Block).Items(Start).Value)
 
@@ -897,7 +900,8 @@ Public Class VisualReflexive
                     Case "stringref"
 
                         Try
-                            BW.Write(CInt(Blocks(0).Items(Start).Value))
+                            BW.Write(CShort(Blocks(0).Items(Start).Value))
+                            BW.Write(CShort(Me.Map.Strings(CInt(Blocks(0).Items(Start).Value)).Length) << 8)
                         Catch f As Exception
                             BW.Write(CShort(Me.Map.Strings(1).Length) << 8)
                             BW.Write(CShort(1))
@@ -963,12 +967,14 @@ Public Class VisualReflexive
 
                     'YEAH! Recall the puppy!
                     .InitialCall(Me.Map, Me.Tag, Me.List(II), Me.Length, Me.Magic,
-                    CInt(Me.Reflexive.Offset - CInt(IIf(Me.Map.Tags(Me.Tag).TagType <> "sbsp", Me.Map.Tags(Me.Tag).MetaOffset, 0))) + Me.ParentOffset +
+                    CInt(Me.Reflexive.Offset - CInt(IIf(Me.Map.Tags(Me.Tag).TagType <> "sbsp", Me.Map.Tags(Me.Tag).MetaOffset, 0))) +
                     CInt(IIf(Me.cmbBlock.Text = "", 0, Me.cmbBlock.Text)) * CInt(Me.Length))
 
-                    'Reread and show values....
-                    .cmbBlock.SelectedIndex = 0
-                    .ShowValues(0)
+                    'Reread and show values of a child that has blocks....
+                    If .Count > 0 Then
+                        .cmbBlock.SelectedIndex = 0
+                        .ShowValues(0)
+                    End If
 
                 End With
 

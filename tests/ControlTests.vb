@@ -46,6 +46,44 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub TagReferenceShowsTheTagAndTurnsRedOnAnUnknownName()
+        Dim Map As New HaloMapStruct("sample.map")
+        Dim Ref As New VisualReference With {.Type = VisualReference.Format.TagReference}
+        Ref.InitialCall("Icon", Map, "", "bitm")
+        Dim Raised As Integer
+        AddHandler Ref.NewReference, Sub() Raised += 1
+
+        Ref.Value = Map.Tags(3).Identifier
+        Assert.Equal("bitm", Ref.cmbAux.Text)
+        Assert.Equal("bitmaps\rifle", Ref.cmbReference.Text)
+        Assert.Equal({"bitmaps\pistol", "bitmaps\rifle"}, Ref.cmbReference.Items.Cast(Of String))
+        Assert.Equal(Color.Black, Ref.cmbReference.ForeColor)
+        Assert.Equal(1, Raised)
+        Assert.Equal(Map.Tags(3).Identifier, Ref.Value)
+
+        Ref.cmbReference.Text = "bitmaps\sword"
+        Assert.Equal(Color.Red, Ref.cmbReference.ForeColor)
+        Assert.Equal(1, Raised)
+        Assert.Equal(-1, Ref.Value)
+    End Sub
+
+    <Fact>
+    Public Sub TagReferenceWithNoClassShowsTheTagsOwnAndBlanksAnUnknownId()
+        Dim Map As New HaloMapStruct("sample.map")
+        Dim Ref As New VisualReference With {.Type = VisualReference.Format.TagReference}
+        Ref.InitialCall("Any", Map, "")
+
+        Ref.Value = Map.Tags(1).Identifier
+        Assert.Equal("weap", Ref.cmbAux.Text)
+        Assert.Equal("weapons\rifle\rifle", Ref.cmbReference.Text)
+
+        Ref.Value = -1
+        Assert.Equal("", Ref.cmbAux.Text)
+        Assert.Equal("", Ref.cmbReference.Text)
+        Assert.Equal(-1, Ref.Value)
+    End Sub
+
+    <Fact>
     Public Sub StringReferenceShowsTheStringAndItsLengthAndTurnsRedOnAnUnknownOne()
         Dim Map As New HaloMapStruct("sample.map")
         Dim Ref As New VisualReference With {.Type = VisualReference.Format.StringReference}
