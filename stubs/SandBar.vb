@@ -64,7 +64,9 @@ Namespace TD.SandBar
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             MyBase.OnPaint(e)
-            TextRenderer.DrawText(e.Graphics, Text, New Font(Font, FontStyle.Bold), New Rectangle(4, 0, Width - 8, Padding.Top), ForeColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.Left)
+            Using Caption As New Font(Font, FontStyle.Bold)
+                TextRenderer.DrawText(e.Graphics, Text, Caption, New Rectangle(4, 0, Width - 8, Padding.Top), ForeColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.Left)
+            End Using
         End Sub
 
     End Class
