@@ -86,6 +86,10 @@ Public Class VisualReflexive
         'Clear the main panel of controls
         'We basically just start a blank slate...
 
+        ' The controls of an earlier call are disposed, as new ones replace them.
+        Do While pnlMain.Controls.Count > 0
+            pnlMain.Controls(0).Dispose()
+        Loop
         pnlMain.Controls.Clear()
 
         'Sort of set our height up defaulted..
@@ -787,18 +791,17 @@ Public Class VisualReflexive
 
                     Case "string32"
 
-                        ' Each character is written through the writer's encoding and followed by
-                        ' one zero byte. The count written follows the text length, not the 32
-                        ' chars read.
+                        ' Each character is written through the writer's encoding. At most 32
+                        ' chars are written, followed by one zero byte when the text is shorter.
                         Temp = CStr(Blocks(Start).Items(Start2).Value)
 
-                        For I As Integer = 0 To Temp.Length - 1
+                        For I As Integer = 0 To Math.Min(Temp.Length, 32) - 1
 
                             BW.Write(Temp.Chars(I))
 
                         Next
 
-                        BW.Write(CByte(0))
+                        If Temp.Length < 32 Then BW.Write(CByte(0))
 
                     Case "dependency"
 
@@ -827,8 +830,9 @@ Public Class VisualReflexive
                             MsgBox(Hex$(CInt(Blocks(Start).Items(Start2).Value)))
                         Catch f As Exception
 
-                            BW.Write(CShort(Me.Map.Strings(1).Length) << 8)
+                            BW.BaseStream.Seek(Blocks(Start).Items(Start2).Location, SeekOrigin.Begin)
                             BW.Write(CShort(1))
+                            BW.Write(CShort(Me.Map.Strings(1).Length) << 8)
 
                         End Try
 
@@ -872,13 +876,13 @@ Public Class VisualReflexive
 
                         Dim Temp As String = CStr(Blocks(0).Items(Start).Value)
 
-                        For I As Integer = 0 To Temp.Length - 1
+                        For I As Integer = 0 To Math.Min(Temp.Length, 32) - 1
 
                             BW.Write(Temp.Chars(I))
 
                         Next
 
-                        BW.Write(CByte(0))
+                        If Temp.Length < 32 Then BW.Write(CByte(0))
 
                     Case "dependency"
 
@@ -903,8 +907,9 @@ Public Class VisualReflexive
                             BW.Write(CShort(Blocks(0).Items(Start).Value))
                             BW.Write(CShort(Me.Map.Strings(CInt(Blocks(0).Items(Start).Value)).Length) << 8)
                         Catch f As Exception
-                            BW.Write(CShort(Me.Map.Strings(1).Length) << 8)
+                            BW.BaseStream.Seek(Blocks(0).Items(Start).Location, SeekOrigin.Begin)
                             BW.Write(CShort(1))
+                            BW.Write(CShort(Me.Map.Strings(1).Length) << 8)
                         End Try
 
 
@@ -941,9 +946,11 @@ Public Class VisualReflexive
 
         Dim BW As New BinaryWriter(New FileStream(Map.MapFile, FileMode.Open))
 
-        Me.Save(BW)
-
-        BW.Close()
+        Try
+            Me.Save(BW)
+        Finally
+            BW.Close()
+        End Try
         BW = Nothing
 
         ParentBlock = iParentBlock

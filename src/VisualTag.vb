@@ -35,7 +35,8 @@ Public Class VisualTag
         ' External DTDs and entities are not fetched while loading.
         XmlD.XmlResolver = Nothing
         XmlD.Load(Doc)
-        List = XmlD.ChildNodes
+        ' The root element alone, so an XML declaration before it is passed over.
+        List = XmlD.SelectNodes("/*")
 
         vrxMain.cmbBlock.Items.Add("Main")
         vrxMain.cmbBlock.SelectedIndex = 0
@@ -57,8 +58,11 @@ Public Class VisualTag
         ' FileMode.Open needs an existing file and does not truncate it, so only the bytes vrxMain
         ' writes change.
         Dim BWR As New BinaryWriter(New FileStream(Map.MapFile, FileMode.Open))
-        vrxMain.Save(BWR)
-        BWR.Close()
+        Try
+            vrxMain.Save(BWR)
+        Finally
+            BWR.Close()
+        End Try
         BWR = Nothing
     End Sub
 

@@ -15,13 +15,22 @@ Module Helpers
     End Function
 
     ''' <summary>
-    ''' Opens a weap tag of the map at Path with the sample plugin, as the start does.
+    ''' Opens a weap tag of the map at Path with the sample plugin or another, as the start does.
     ''' </summary>
-    Function OpenTag(ByVal Path As String, Optional ByVal Name As String = "weapons\pistol\pistol") As VisualTag
+    Function OpenTag(ByVal Path As String, Optional ByVal Name As String = "weapons\pistol\pistol", Optional ByVal Plugin As String = "weap.xml") As VisualTag
         Dim Map As New HaloMapStruct(Path)
         Dim Tag As New VisualTag
-        Tag.InitialCall(Map, Map.LocateByTagClassAndFilename("weap", Name), "weap.xml", Map.Magic)
+        Tag.InitialCall(Map, Map.LocateByTagClassAndFilename("weap", Name), Plugin, Map.Magic)
         Return Tag
+    End Function
+
+    ''' <summary>
+    ''' A copy of the sample plugin with Text replaced by Changed, and Head put before it.
+    ''' </summary>
+    Function Plugin(ByVal Text As String, ByVal Changed As String, Optional ByVal Head As String = "") As String
+        Dim Path As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(Path, Head & IO.File.ReadAllText("weap.xml").Replace(Text, Changed))
+        Return Path
     End Function
 
     Function All(Of T As Control)(ByVal Parent As Control) As List(Of T)

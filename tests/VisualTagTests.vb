@@ -26,6 +26,14 @@ Public Class VisualTagTests
     End Sub
 
     <Fact>
+    Public Sub APluginWithADeclarationAndARealInABlockOpens()
+        Dim Tag As VisualTag = OpenTag(CopyMap(), , Plugin("type=""float"" name=""Damage""", "type=""real"" name=""Damage""", "<?xml version=""1.0""?>"))
+
+        Assert.Equal("12", Box(Tag, "Clip").Text)
+        Assert.Equal("1.5", Box(Tag, "Damage").Text)
+    End Sub
+
+    <Fact>
     Public Sub SaveWritesTheEditsAndKeepsEveryOtherByte()
         Dim Path As String = CopyMap()
         Dim Tag As VisualTag = OpenTag(Path)
@@ -61,6 +69,32 @@ Public Class VisualTagTests
         Tag.Save()
 
         Assert.Equal(File.ReadAllBytes("sample.map"), File.ReadAllBytes(Path))
+    End Sub
+
+    <Fact>
+    Public Sub SaveKeepsAFullString32ToItsOwnBytes()
+        Dim Path As String = CopyMap()
+        ' Without Ammo, nothing writes the field after Name again.
+        Dim Tag As VisualTag = OpenTag(Path, , Plugin("type=""integer"" name=""Ammo""", "type=""none"" name=""Ammo"""))
+        Box(Tag, "Name").Text = New String("a"c, 32)
+        Tag.Save()
+
+        Dim Expected() As Byte = File.ReadAllBytes("sample.map")
+        Text.Encoding.ASCII.GetBytes(New String("a"c, 32)).CopyTo(Expected, &H880)
+        Assert.Equal(Expected, File.ReadAllBytes(Path))
+    End Sub
+
+    <Fact>
+    Public Sub ABadNumberInABlockLeavesTheMapFree()
+        Dim Path As String = CopyMap()
+        Dim Tag As VisualTag = OpenTag(Path)
+        Dim Magazines As VisualReflexive = Reflexive(Tag, "Magazines")
+
+        Box(Magazines, "Rounds").Text = "many"
+        Assert.ThrowsAny(Of Exception)(Sub() Magazines.cmbBlock.SelectedIndex = 1)
+
+        ' Save opens the map the same way.
+        Call New FileStream(Path, FileMode.Open).Close()
     End Sub
 
     <Fact>
