@@ -97,7 +97,7 @@ Public Class VisualReflexive
         Me.Height = 88
         ' One entry per child node, with the same index. Children that are neither "struct" nor
         ' "value" leave empty entries.
-        ReDim Items((List.Count) - 1)
+        ReDim Items(List.Count - 1)
 
         'Start reading the attributes of the reflexive
 
@@ -143,7 +143,7 @@ Public Class VisualReflexive
 
                             Dim BR As New BinaryReader(New FileStream(Map.MapFile, FileMode.Open))
                             'We set the location, size and count for our global reflexive.....
-                            BR.BaseStream.Seek(Map.Tags(Tag).MetaOffset + CInt(ParentOffset) + Me.Offset, SeekOrigin.Begin)
+                            BR.BaseStream.Seek(Map.Tags(Tag).MetaOffset + ParentOffset + Me.Offset, SeekOrigin.Begin)
                             ' The position of the count/pointer pair is remembered so
                             ' ReadStruct(True) can read it again later.
                             Me.Reflexive.Location = CInt(BR.BaseStream.Position)
@@ -230,7 +230,7 @@ Public Class VisualReflexive
                         'Because this isn't a root, we must add the parent's offset
                         StructInstance.InitialCall(Me.Map, Me.Tag, List(Start), Me.Length, Me.Magic,
                         CInt(Me.Reflexive.Offset - CInt(IIf(Me.Map.Tags(Tag).TagType <> "sbsp", Me.Map.Tags(Tag).MetaOffset, 0))) +
-                        CInt(IIf(Me.cmbBlock.Text = "", 0, Me.cmbBlock.Text)) * CInt(Me.Length))
+                        CInt(IIf(Me.cmbBlock.Text = "", 0, Me.cmbBlock.Text)) * Me.Length)
                     End If
 
                     ' Controls docked to the top stack in reverse z-order, so each new control is
@@ -296,7 +296,7 @@ Public Class VisualReflexive
                             'We add 1 to our pnl...
                             Me.Height = Me.Height + Temp.Height
 
-                            Me.pnlMain.Controls.Add((Temp))
+                            Me.pnlMain.Controls.Add(Temp)
 
                             Temp.BringToFront()
 
@@ -623,14 +623,13 @@ Public Class VisualReflexive
         Dim Combo As Integer        'Stringref 
         Dim Length As Integer       'Stringref
         Dim Index As Short          'Stringref
-        Dim Temp As String          'General purpose string
 
         If ReRead Then
 
             Blocks = Nothing
 
             'Seek to offset..
-            BR.BaseStream.Seek(CInt(ParentOffset) + ParentBlock * ParentSize + Me.Reflexive.Location, SeekOrigin.Begin)
+            BR.BaseStream.Seek(ParentOffset + ParentBlock * ParentSize + Me.Reflexive.Location, SeekOrigin.Begin)
 
             Me.Reflexive.Count = BR.ReadInt32
             Me.Reflexive.Offset = BR.ReadInt32 - Me.Magic
@@ -702,8 +701,7 @@ Public Class VisualReflexive
                         'We seek forward 4...
                         BR.BaseStream.Seek(4, SeekOrigin.Current)
 
-                        Temp = CStr(BR.ReadInt32)
-                        Blocks(Start).Items(Start2).Value = CInt(Temp)
+                        Blocks(Start).Items(Start2).Value = BR.ReadInt32
 
                     Case "stringref"
 
@@ -975,7 +973,7 @@ Public Class VisualReflexive
                     'YEAH! Recall the puppy!
                     .InitialCall(Me.Map, Me.Tag, Me.List(II), Me.Length, Me.Magic,
                     CInt(Me.Reflexive.Offset - CInt(IIf(Me.Map.Tags(Me.Tag).TagType <> "sbsp", Me.Map.Tags(Me.Tag).MetaOffset, 0))) +
-                    CInt(IIf(Me.cmbBlock.Text = "", 0, Me.cmbBlock.Text)) * CInt(Me.Length))
+                    CInt(IIf(Me.cmbBlock.Text = "", 0, Me.cmbBlock.Text)) * Me.Length)
 
                     'Reread and show values of a child that has blocks....
                     If .Count > 0 Then
@@ -1007,7 +1005,7 @@ Public Class VisualReflexive
         Else
 
             'Otherwise....
-            Me.Blocks(CInt((Me.cmbBlock.Text))).Items(CInt(Bit.Tag)).Value = Bit.Value
+            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Bit.Tag)).Value = Bit.Value
 
         End If
 
@@ -1026,7 +1024,7 @@ Public Class VisualReflexive
         Else
 
             'Otherwise....
-            Me.Blocks(CInt((Me.cmbBlock.Text))).Items(CInt(Bit.Tag)).Value = Bit.Text
+            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Bit.Tag)).Value = Bit.Text
 
         End If
 
@@ -1044,7 +1042,7 @@ Public Class VisualReflexive
         Else
 
             'Otherwise....
-            Me.Blocks(CInt((Me.cmbBlock.Text))).Items(CInt(Enumerator.Tag)).Value = Enumerator.Value
+            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Enumerator.Tag)).Value = Enumerator.Value
 
         End If
 
@@ -1062,7 +1060,7 @@ Public Class VisualReflexive
         Else
 
             'Otherwise....
-            Me.Blocks(CInt((Me.cmbBlock.Text))).Items(CInt(Reference.Tag)).Value = Reference.Value
+            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Reference.Tag)).Value = Reference.Value
 
         End If
 
@@ -1077,7 +1075,7 @@ Public Class VisualReflexive
         ' Values are shown first, then the change is passed down so nested structs follow the
         ' selected block.
         ShowValues(CInt(Me.cmbBlock.Text))
-        ParentBlockChanged(CInt((Me.cmbBlock.Text)))
+        ParentBlockChanged(CInt(Me.cmbBlock.Text))
 
     End Sub
 
