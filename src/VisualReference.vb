@@ -46,7 +46,7 @@ Public Class VisualReference
             Select Case RefType
 
                 Case Format.TagReference
-                    Dim x, y As Integer
+                    Dim x As Integer
                     ' Any failed lookup leaves both boxes blank.
                     Try
                         ' An empty class filter from InitialCall means the tag's own type is

@@ -53,7 +53,7 @@ Public Class VisualReflexive
     ''' Height are reset here so a reload starts from the base height of 88.
     ''' </summary>
     Public Sub InitialCall(ByRef iMap As HaloMapStruct, ByVal iTag As Integer, ByRef iNode As XmlNode,
-                    ByVal iParentSize As Integer, ByVal mMagic As Long, Optional ByVal iParentOffset As Integer = 0,
+                    ByVal iParentSize As Integer, ByVal iMagic As Long, Optional ByVal iParentOffset As Integer = 0,
                     Optional ByVal iRoot As Boolean = False)
 
         'This runs when we start up the control...
@@ -81,7 +81,7 @@ Public Class VisualReflexive
 
         ParentOffset = iParentOffset
 
-        Magic = mMagic
+        Magic = iMagic
 
         'Clear the main panel of controls
         'We basically just start a blank slate...
@@ -257,7 +257,7 @@ Public Class VisualReflexive
                             Me.Items(Start).Container = New Windows.Forms.TextBox
 
                             Dim Temp As New Panel
-                            Dim TempOH As TextBox = DirectCast(Me.Items(Start).Container, TextBox)
+                            Dim Box As TextBox = DirectCast(Me.Items(Start).Container, TextBox)
 
                             With Temp
                                 .Dock = DockStyle.Top
@@ -265,7 +265,7 @@ Public Class VisualReflexive
                                 .BorderStyle = BorderStyle.None
                             End With
 
-                            With TempOH
+                            With Box
                                 .BorderStyle = BorderStyle.FixedSingle
                                 .BackColor = System.Drawing.Color.White
                                 .Size = New Size(120, 24)
@@ -275,7 +275,7 @@ Public Class VisualReflexive
                                 .Tag = Start
                             End With
 
-                            Temp.Controls.Add(TempOH)
+                            Temp.Controls.Add(Box)
 
                             'Now our label...
                             With Me.Items(Start)
@@ -304,7 +304,7 @@ Public Class VisualReflexive
                             ' assignments from ReadStruct and ShowValues still raise it. The
                             ' edited text is stored as a String, and WriteValues converts it with
                             ' CSng, CShort or CInt, so text that is not numeric throws there.
-                            AddHandler TempOH.TextChanged, AddressOf TextBox_Changed
+                            AddHandler Box.TextChanged, AddressOf TextBox_Changed
 
 
                         Case "bitmask16", "bitmask32"
@@ -995,17 +995,17 @@ Public Class VisualReflexive
     ''' </summary>
     Private Sub Bitmask_Changed(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim Bit As VisualBitmask = DirectCast(sender, VisualBitmask)
+        Dim Bitmask As VisualBitmask = DirectCast(sender, VisualBitmask)
 
         If Root Then
 
             'If we are root...
-            Me.Blocks(0).Items(CInt(Bit.Tag)).Value = Bit.Value
+            Me.Blocks(0).Items(CInt(Bitmask.Tag)).Value = Bitmask.Value
 
         Else
 
             'Otherwise....
-            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Bit.Tag)).Value = Bit.Value
+            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Bitmask.Tag)).Value = Bitmask.Value
 
         End If
 
@@ -1013,18 +1013,18 @@ Public Class VisualReflexive
 
     Private Sub TextBox_Changed(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim Bit As TextBox = DirectCast(sender, TextBox)
+        Dim Box As TextBox = DirectCast(sender, TextBox)
 
         If Root Then
 
             'If we are root...
-            Me.Blocks(0).Items(CInt(Bit.Tag)).Value = Bit.Text
+            Me.Blocks(0).Items(CInt(Box.Tag)).Value = Box.Text
 
 
         Else
 
             'Otherwise....
-            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Bit.Tag)).Value = Bit.Text
+            Me.Blocks(CInt(Me.cmbBlock.Text)).Items(CInt(Box.Tag)).Value = Box.Text
 
         End If
 
